@@ -1,0 +1,27 @@
+Option Strict On
+Option Explicit On
+
+
+<Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "11.0.0.0"), _
+ Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+Partial Friend NotInheritable Class MySettings
+    Inherits Global.System.Configuration.ApplicationSettingsBase
+
+    Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
+
+    Public Shared ReadOnly Property [Default]() As MySettings
+        Get
+            Return defaultInstance
+        End Get
+    End Property
+
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl), _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://gmweb.example/GMWeb/WebService/GmWebSearch.asmx")> _
+    Public ReadOnly Property GMExcelAddIn_GMWebService_GmWebSearch() As String
+        Get
+            Return CType(Me("GMExcelAddIn_GMWebService_GmWebSearch"), String)
+        End Get
+    End Property
+End Class
