@@ -3,6 +3,7 @@ Imports Microsoft.Office.Tools.Excel
 Module ExcelAddInLibrary
 
     Public g_gmserv As New GMExcelAddIn.GMWebService.GmWebSearch
+    Public g_objVSTOSheet As Microsoft.Office.Tools.Excel.Worksheet
 
     Public PERIOD_MONTH As String = "M"
     Public PERIOD_QUARTER As String = "Q"

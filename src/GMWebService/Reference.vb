@@ -586,4 +586,56 @@ Namespace GMWebService
         End Property
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub GetDisplayCodeCompletedEventHandler(ByVal sender As Object, ByVal e As GetDisplayCodeCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub addQuotCompletedEventHandler(ByVal sender As Object, ByVal e As addQuotCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub transValCompletedEventHandler(ByVal sender As Object, ByVal e As transValCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub PeriodDTCompletedEventHandler(ByVal sender As Object, ByVal e As PeriodDTCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub DateDTCompletedEventHandler(ByVal sender As Object, ByVal e As DateDTCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub GetCategoryDimensionDTCompletedEventHandler(ByVal sender As Object, ByVal e As GetCategoryDimensionDTCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub BindDimensionCompletedEventHandler(ByVal sender As Object, ByVal e As BindDimensionCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")>  _
+    Public Delegate Sub QueryData1CompletedEventHandler(ByVal sender As Object, ByVal e As QueryData1CompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class QueryData1CompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+
+        Private results() As Object
+
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+
+        Public ReadOnly Property Result() As System.Data.DataTable
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),System.Data.DataTable)
+            End Get
+        End Property
+
+        Public ReadOnly Property strMessage() As String
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),String)
+            End Get
+        End Property
+    End Class
+
 End Namespace
