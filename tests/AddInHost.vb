@@ -1,4 +1,4 @@
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: CollectionBehavior(CollectionBehavior.CollectionPerAssembly)>
 
 ''' <summary>
 ''' Loads the add-in once, as Excel does: one Application, the VSTO factory and ThisAddIn, whose
