@@ -122,7 +122,7 @@ Public Class frmMain1
 
         If setListItem(cboDateKind, objTable, False, False, "") = False Then Return
 
-        cboDateKind.SelectedValue = IIf(m_objQueryCondition.m_blnRepublic, 1, 0)
+        cboDateKind.SelectedValue = IIf(m_objQueryCondition.m_blnRepublic, "1", "0")
     End Sub
     Private Sub ChangeDateByPeriod()
         Dim intDateLen As Integer = IIf(m_objQueryCondition.m_blnRepublic, 4, 5)
