@@ -589,7 +589,7 @@ Public Class frmMain1
         End If
 
         Select Case cboPeriod.SelectedValue
-            Case "M", "YM"
+            Case "M", "YM", "JN", "EM"
                 intMonthNum = 3
                 If Not DateFormatCheck(cboDateBeg.Text, intDateLen, intMonthNum, "/") Then
                     MsgBox("起始日期格式錯誤！", MsgBoxStyle.Information)
@@ -864,21 +864,22 @@ Public Class frmMain1
     End Sub
 
     ''' <summary>
-    ''' Always returns a Republic-era code, whichever calendar is shown: "2023/05" gives "11205",
-    ''' "112Q2" stays "112Q2", and a year "2023" gives "112". The converted Western year is not
-    ''' padded, so years before 2011 give fewer than three digits.
+    ''' Returns the code in the calendar shown, as the date lists' values are: "2023/05" gives
+    ''' "202305", "112/05" gives "11205", "112Q2" stays "112Q2", and a year "2023" stays "2023".
+    ''' The text is read by the period and calendar that the lists were bound with, which the
+    ''' combo handlers record only after converting, so it reads the old text while they convert.
     ''' </summary>
     Friend Default ReadOnly Property [DateValue](ByVal cbo As ComboBox) As String
         Get
             Dim intDateLen As Integer = 3
             Dim strDate As String = ""
             strDate = Mid(cbo.Text, 1, intDateLen)
-            If cboDateKind.SelectedValue = 0 Then
+            If Not m_objQueryCondition.m_blnRepublic Then
                 intDateLen = 4
-                strDate = CStr(CInt(Mid(cbo.Text, 1, intDateLen)) - 1911)
+                strDate = Mid(cbo.Text, 1, intDateLen)
             End If
-            Select Case cboPeriod.SelectedValue
-                Case "M", "YM"
+            Select Case m_objQueryCondition.m_strPeriod
+                Case "M", "YM", "JN", "EM"
                     ' Month text has a "/" after the year, which the +2 skips; quarter text keeps
                     ' its "Q".
                     strDate = strDate & Mid(cbo.Text, intDateLen + 2)
