@@ -4,9 +4,6 @@
 set -eu
 cd "$(dirname "$0")/.."
 dotnet build GMExcelAddIn.slnx -nologo -v q
-mono stubs/GmWebSearch/bin/GmWebSearchService.dll &
-service=$!
-trap 'kill $service' EXIT
-for _ in $(seq 100); do (echo > /dev/tcp/127.0.0.1/8731) 2>/dev/null && break; sleep 0.2; done
+. stubs/GmWebSearch/serve.sh
 if [ -n "${DISPLAY:-}" ]; then run=; else run="xvfb-run -a"; fi
 $run mono stubs/Excel/Host/bin/Debug/net48/ExcelHost.exe

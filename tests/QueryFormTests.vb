@@ -38,24 +38,23 @@ Public Class QueryFormTests
         Return strText
     End Function
 
-    Private Sub ClickItem(ByVal ParamArray aryPath() As String)
-        Dim objNodes As TreeNodeCollection = f.tvItem1.Nodes
-        Dim objNode As TreeNode = Nothing
-        For Each strText In aryPath
-            objNode = objNodes.Cast(Of TreeNode).First(Function(n) n.Text = strText)
-            objNodes = objNode.Nodes
-        Next
-        GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.tvItem1, {New TreeNodeMouseClickEventArgs(objNode, MouseButtons.Left, 1, 0, 0)})
-    End Sub
-
-    Private Function DimensionNode(ByVal ParamArray aryPath() As String) As TreeNode
-        Dim objNodes As TreeNodeCollection = f.tvDimension.Nodes
+    Private Shared Function NodeAt(ByVal objNodes As TreeNodeCollection, ByVal aryPath() As String) As TreeNode
         Dim objNode As TreeNode = Nothing
         For Each strText In aryPath
             objNode = objNodes.Cast(Of TreeNode).First(Function(n) n.Text = strText)
             objNodes = objNode.Nodes
         Next
         Return objNode
+    End Function
+
+    ''' <summary>Clicks an item of the statistics tree as the mouse does.</summary>
+    Private Sub ClickItem(ByVal ParamArray aryPath() As String)
+        Dim objNode As TreeNode = NodeAt(f.tvItem1.Nodes, aryPath)
+        GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.tvItem1, {New TreeNodeMouseClickEventArgs(objNode, MouseButtons.Left, 1, 0, 0)})
+    End Sub
+
+    Private Function DimensionNode(ByVal ParamArray aryPath() As String) As TreeNode
+        Return NodeAt(f.tvDimension.Nodes, aryPath)
     End Function
 
     Private Function Texts(ByVal objNodes As TreeNodeCollection) As String()

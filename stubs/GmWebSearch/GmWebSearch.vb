@@ -26,6 +26,11 @@ Public Class GmWebSearch
 
     <WebMethod()>
     Public Function addQuot(ByVal str As String) As String
+        Return Quote(str)
+    End Function
+
+    ''' <summary>A string literal for a DataView filter, its quotes doubled.</summary>
+    Private Shared Function Quote(ByVal str As String) As String
         Return "'" & If(str, "").Replace("'", "''") & "'"
     End Function
 
@@ -38,7 +43,7 @@ Public Class GmWebSearch
     <WebMethod()>
     Public Function PeriodDT(ByVal strCode As String, ByRef strDateYear As String, ByRef strDateQuarter As String, ByRef strDateMonth As String, ByRef strFieldGroupId As String) As DataTable
         Dim dt As DataTable = Table("period").Clone()
-        For Each row As DataRow In Table("period").Select(If(String.IsNullOrEmpty(strCode), "", "code = " & addQuot(strCode)))
+        For Each row As DataRow In Table("period").Select(If(String.IsNullOrEmpty(strCode), "", "code = " & Quote(strCode)))
             dt.ImportRow(row)
         Next
         Return dt
@@ -90,7 +95,7 @@ Public Class GmWebSearch
     <WebMethod()>
     Public Function BindDimension(ByVal aryCode() As String, ByRef intFieldGroupId As Integer, ByRef blnBindProduct As Boolean) As DataTable
         Dim dt As New DataTable("dimension")
-        Dim objItem As DataRow = Table("item").Select("item_code = " & addQuot(aryCode(1))).FirstOrDefault()
+        Dim objItem As DataRow = Table("item").Select("item_code = " & Quote(aryCode(1))).FirstOrDefault()
         If objItem IsNot Nothing Then intFieldGroupId = CInt(objItem("field_group_id"))
         Dim strGroup As String = If(aryCode.Length > 3, aryCode(3), "")
         Dim objGroup As DataRow = If(strGroup = "", Nothing, GroupOf(strGroup))
@@ -100,8 +105,8 @@ Public Class GmWebSearch
             dt.Columns.Add(strColumn, If(strColumn = "depth", GetType(Integer), GetType(String)))
         Next
         If objGroup Is Nothing Then Return dt
-        Dim strNo As String = Table("item_group").Select("item_code = " & addQuot(aryCode(1)) & " and dimension_group_code = " & addQuot(strGroup))(0)("dimension_no")
-        For Each row As DataRow In Table("dimension").Select("dimension_group_code = " & addQuot(strGroup))
+        Dim strNo As String = Table("item_group").Select("item_code = " & Quote(aryCode(1)) & " and dimension_group_code = " & Quote(strGroup))(0)("dimension_no")
+        For Each row As DataRow In Table("dimension").Select("dimension_group_code = " & Quote(strGroup))
             If blnBindProduct Then
                 dt.Rows.Add(row("parent_code"), row("dimension_code"), row("dimension_code"), strGroup, row("dimension_name"), intFieldGroupId, strNo)
             Else
@@ -143,7 +148,7 @@ Public Class GmWebSearch
         dt.Columns.Add("unit")
         For Each strEntry As String In If(aryList, New String() {})
             Dim aryKey() As String = strEntry.Split(New String() {strSplitSym}, StringSplitOptions.None)
-            Dim objItem As DataRow = If(aryKey.Length < 6, Nothing, Table("item").Select("item_code = " & addQuot(aryKey(2))).FirstOrDefault())
+            Dim objItem As DataRow = If(aryKey.Length < 6, Nothing, Table("item").Select("item_code = " & Quote(aryKey(2))).FirstOrDefault())
             Dim intNo As Integer
             If objItem Is Nothing OrElse Not Integer.TryParse(aryKey(5), intNo) OrElse intNo < 0 OrElse intNo > 5 Then
                 strMessage = "查無此統計項目：" & strEntry
@@ -174,13 +179,13 @@ Public Class GmWebSearch
     End Function
 
     Private Shared Function GroupOf(ByVal strGroup As String) As DataRow
-        Return Table("group").Select("dimension_group_code = " & New GmWebSearch().addQuot(strGroup)).FirstOrDefault()
+        Return Table("group").Select("dimension_group_code = " & Quote(strGroup)).FirstOrDefault()
     End Function
 
     Private Shared Function DepthOf(ByVal row As DataRow) As Integer
         Dim strParent As String = CStr(row("parent_code"))
         If strParent = "" Then Return 1
-        Return 1 + DepthOf(Table("dimension").Select("dimension_code = '" & strParent.Replace("'", "''") & "'")(0))
+        Return 1 + DepthOf(Table("dimension").Select("dimension_code = " & Quote(strParent))(0))
     End Function
 
     ''' <summary>A series' figures by month number (Republic year * 12 + month - 1).</summary>
