@@ -39,7 +39,7 @@ Public Class ExportTests
         Assert.Equal(New Object() {115.72D, 117.38D, 118.87D}, Column(objSheet, 2))
         Assert.Equal(New Object() {59404D, 62156D, 63418D}, Column(objSheet, 3))
         Assert.Equal("#,##0.00", objSheet.Cells(2, 2).NumberFormatLocal)
-        Assert.Equal("59,404", objSheet.Cells(2, 3).Text)
+        Assert.Equal("#,##0", objSheet.Cells(2, 3).NumberFormatLocal)
         Assert.Equal(XlHAlign.xlHAlignRight, objSheet.Cells(4, 3).HorizontalAlignment)
         Assert.Equal("@", objSheet.Cells(2, 1).NumberFormatLocal)
     End Sub
