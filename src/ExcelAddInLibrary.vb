@@ -459,7 +459,7 @@ Module ExcelAddInLibrary
         Dim lst As New List(Of ListBoxValue)
         Dim objListItem As ListBoxValue
         ' The first #GMWebSearch comment supplies the period and date range. A second one ends the
-        ' scan, and every other comment becomes a query item.
+        ' scan, and every other comment with an item key's fields becomes a query item.
         For Each objCmt As Microsoft.Office.Interop.Excel.Comment In g_objVSTOSheet.Comments
             Dim strText As String = objCmt.Text
             strKeys = strText.Split(COMMENT_SPLIT_SYM)
@@ -476,7 +476,7 @@ Module ExcelAddInLibrary
                 Else
                     Exit For
                 End If
-            Else
+            ElseIf strKeys.Length > DimenValue.No Then
                 ' This resets the structure so that fields from the previous item do not carry
                 ' over.
                 objListItem = Nothing

@@ -290,9 +290,9 @@ Public Class frmMain1
                         strCurDate = cboDateEnd.Items(0).Row(0)
                     End If
                     cboDateEnd.SelectedValue = strCurDate
-                    ' With fewer entries than the default range, the begin date is the oldest
-                    ' entry.
-                    If cboDateBeg.Items.Count < DEFAULT_DATE_RANGE_MONTH Then
+                    ' With fewer entries than the default range from the end date on, the begin
+                    ' date is the oldest entry.
+                    If cboDateBeg.Items.Count < cboDateEnd.SelectedIndex + DEFAULT_DATE_RANGE_MONTH Then
                         cboDateBeg.SelectedValue = CType(cboDateBeg.Items(cboDateBeg.Items.Count - 1), DataRowView).Row(0)
                     Else
                         cboDateBeg.SelectedValue = CType(cboDateBeg.Items(cboDateEnd.SelectedIndex + DEFAULT_DATE_RANGE_MONTH - 1), DataRowView).Row(0)
@@ -423,8 +423,8 @@ Public Class frmMain1
                 nodeBrother.Collapse()
             End If
         Next
-        ' Only leaf nodes act; parent nodes just expand and collapse.
-        If objNode.Nodes.Count = 0 Then
+        ' Only leaf items act; parent nodes and categories just expand and collapse.
+        If objNode.Nodes.Count = 0 AndAlso Not IsNothing(objNode.Parent) Then
             strPublicSet = Split(objNode.Tag, ":")
             tblDimension = g_gmserv.BindDimension(strPublicSet, intUpperId, blnIsProduct)
             tvDimension.Nodes.Clear()
@@ -710,7 +710,9 @@ Public Class frmMain1
 
 
         ' Setting objNodes(0).Checked raises AfterCheck for the select-all node. With the flag
-        ' off, CheckAllNodes returns at once and the siblings keep their state.
+        ' off, CheckAllNodes returns at once and the siblings keep their state. A level without
+        ' a select-all node is left as it is.
+        If Not objNodes(0).Text.Contains("全選") Then Return
         m_blnTriggerCheckAll = False
         If intCount = objNodes.Count - 1 Then
             ' "全選"打勾
@@ -843,6 +845,7 @@ Public Class frmMain1
         frm.grdPreview.DataSource = dt
 
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click

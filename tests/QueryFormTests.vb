@@ -122,6 +122,8 @@ Public Class QueryFormTests
         ClickItem("貿易及商業", "零售業營業額")
         Assert.Equal({"全選", "(1111)綠茶", "(1112)紅茶"}, Texts(DimensionNode("(1)食品", "(11)飲料", "(111)茶類").Nodes))
         Assert.Equal({"(1121)柳橙汁"}, Texts(DimensionNode("(1)食品", "(11)飲料", "(112)果汁").Nodes))
+        ' A category without items does nothing.
+        ClickItem("金融")
         Assert.Equal({"工業生產指數"}, Selected)
     End Sub
 
@@ -142,6 +144,13 @@ Public Class QueryFormTests
         Assert.Equal({"製造業產值：食品製造業", "製造業產值：紡織業", "製造業產值：製造業", "製造業產值：電力及燃氣供應業"}, Selected)
         DimensionNode("全選").Checked = False
         Assert.False(DimensionNode("(C)製造業").Checked)
+
+        ' A node alone at its level has no 全選 beside it, and stays unchecked when unchecked.
+        ClickItem("貿易及商業", "零售業營業額")
+        Dim objLone As TreeNode = DimensionNode("(1)食品", "(11)飲料", "(112)果汁", "(1121)柳橙汁")
+        objLone.Checked = True
+        objLone.Checked = False
+        Assert.False(objLone.Checked)
     End Sub
 
     <Fact>

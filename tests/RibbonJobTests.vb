@@ -25,7 +25,7 @@ Public Class RibbonJobTests
             Assert.Equal("114/12", f.cboDateEnd.Text)
             Assert.Equal("113/12", f.cboDateBeg.Text)
             Assert.Empty(f.lstSelected.Items)
-            Assert.Equal({"工業生產", "貿易及商業"}, f.tvItem1.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal({"工業生產", "貿易及商業", "金融"}, f.tvItem1.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         End Using
     End Sub
 
@@ -35,6 +35,8 @@ Public Class RibbonJobTests
         Dim objSheet = ExportTests.Export("M", True, "11301", "11302", True, strMessage, ExportTests.ITEM_INDEX)
         objSheet.Cells(2, 2).Value = 0
         objSheet.Cells(3, 1).Value = "x"
+        ' A user's own note is no part of the stored query.
+        objSheet.Cells(5, 3).AddComment("待核對")
         Ribbon.btnRefreshSheet_OnAction(New RibbonControl With {.Id = "btnRefreshSheet", .Tag = "Refresh"})
         Assert.Equal(New Object() {115.72D, 117.38D}, ExportTests.Column(objSheet, 2))
         Assert.Equal({"11301", "11302"}, ExportTests.Column(objSheet, 1))
