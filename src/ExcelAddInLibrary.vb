@@ -481,7 +481,7 @@ Module ExcelAddInLibrary
                 ' over.
                 objListItem = Nothing
                 objListItem.m_strValue = strText
-                objListItem.m_strText = strKeys(CommentValue.DateBegin) & ":" & strKeys(DimenValue.Name)
+                objListItem.m_strText = strKeys(DimenValue.ItemName) & ":" & strKeys(DimenValue.Name)
                 lst.Add(objListItem)
             End If
         Next

@@ -117,8 +117,8 @@ Public Class frmMain1
     Private Sub BindPeriodNValueKind()
         Dim objTable As DataTable = InitNewDatatable()
         Dim blnDateKind As Boolean = m_objQueryCondition.m_blnRepublic
-        objTable.Rows.Add(New Object() {0, "西元"})
-        objTable.Rows.Add(New Object() {1, "民國"})
+        objTable.Rows.Add(New Object() {DATE_KIND_西元, "西元"})
+        objTable.Rows.Add(New Object() {DATE_KIND_民國, "民國"})
 
         If setListItem(cboDateKind, objTable, False, False, "") = False Then Return
 
@@ -203,7 +203,7 @@ Public Class frmMain1
 
         ' Returns when the selected kind already matches the stored one, so selecting the same
         ' kind again does not convert twice.
-        If m_objQueryCondition.m_blnRepublic = (cboDateKind.SelectedValue = 1) Then Return
+        If m_objQueryCondition.m_blnRepublic = (cboDateKind.SelectedValue = DATE_KIND_民國) Then Return
         strDateBeg = Me(cboDateBeg)
         strDateEnd = Me(cboDateEnd)
         If m_objQueryCondition.m_blnRepublic = True Then
@@ -218,12 +218,12 @@ Public Class frmMain1
         BindDate(strDateBeg, strDateEnd)
         ' Updated after the conversion, because the branch above uses the stored value as the
         ' calendar being left.
-        m_objQueryCondition.m_blnRepublic = (cboDateKind.SelectedValue = 1)
+        m_objQueryCondition.m_blnRepublic = (cboDateKind.SelectedValue = DATE_KIND_民國)
 
     End Sub
     Private Function BindDate(Optional ByVal strDateBeg As String = "" _
         , Optional ByVal strDateEnd As String = "") As Boolean
-        Dim blnDateKind As Boolean = cboDateKind.SelectedValue = 1
+        Dim blnDateKind As Boolean = cboDateKind.SelectedValue = DATE_KIND_民國
         Dim tblDim As DataTable = g_gmserv.DateDT(cboPeriod.SelectedValue, blnDateKind)
         If IsNothing(tblDim) Then
             Return False
@@ -582,7 +582,7 @@ Public Class frmMain1
         Dim intDateLen As Integer
         ' Valid texts are months such as "112/05" or "2023/05", quarters such as "112Q2" or
         ' "2023Q2", and years as digits only.
-        If cboDateKind.SelectedValue = 1 Then
+        If cboDateKind.SelectedValue = DATE_KIND_民國 Then
             intDateLen = 3
         Else
             intDateLen = 4
@@ -670,7 +670,7 @@ Public Class frmMain1
         ' 建立儲存值所需的資訊
         If e.Node.Checked = True Then
             strPublicSet = strTag.Split(":"c)
-            strItem = strPublicSet(3)
+            strItem = strPublicSet(DimenValue.ItemName)
 
             ' 檢查是否已有相同項目存在
             For Each objItem_l As ListBoxValue In m_objList
@@ -836,9 +836,9 @@ Public Class frmMain1
         For i = 0 To m_objList.Count - 1
             strTag = m_objList(i).m_strValue
             aryDimension = strTag.Split(":"c)
-            strDimension = aryDimension(2)
-            strItem = aryDimension(0)
-            intDimensionCode = aryDimension(5)
+            strDimension = aryDimension(DimenValue.ItemCode)
+            strItem = aryDimension(DimenValue.Code)
+            intDimensionCode = aryDimension(DimenValue.No)
             dt.Columns.Add(strDimension & " " & strItem, GetType(String))
         Next
         SetArrayToDT(dt, aryDimensionData)
