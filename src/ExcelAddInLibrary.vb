@@ -227,7 +227,7 @@ Module ExcelAddInLibrary
         Dim strComment As String
         Dim strFind As String
         Dim strFormat As String
-        Dim dms As Integer
+        Dim intDimenNo As Integer
         For intRow = 0 To aryDate.Count - 1
             aryValue(intRow, 0) = aryDate(intRow)
         Next
@@ -272,14 +272,14 @@ Module ExcelAddInLibrary
             strKeys = m_aryValue(intPos).Split(COMMENT_SPLIT_SYM)
             strItemCode = strKeys(DimenValue.ItemCode)
             strDimenCode = strKeys(DimenValue.Code)
-            dms = strKeys(DimenValue.No)
+            intDimenNo = strKeys(DimenValue.No)
             strFormat = ""
             strFind = "item_code = " & g_gmserv.addQuot(strItemCode)
             ' A dimension number of 0 filters by item code alone. Otherwise the filter also checks
             ' the column dimension_code_N, where N is that number.
             If strKeys(DimenValue.No) <> 0 Then
                 '查詢此欄的第1筆資料：要顯示的數字格式、單位
-                strFind &= " and dimension_code_" & dms.ToString & " = " & g_gmserv.addQuot(strDimenCode)
+                strFind &= " and dimension_code_" & intDimenNo.ToString & " = " & g_gmserv.addQuot(strDimenCode)
             End If
             dvGrid.RowFilter = strFind
             strHeaderText = strKeys(DimenValue.ItemName)

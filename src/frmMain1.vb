@@ -84,7 +84,7 @@ Public Class frmMain1
         ' If period binding fails, the remaining binding is skipped and m_blnOnLoad stays True, so
         ' the combo handlers keep ignoring changes.
         If Not BindPeriod() Then Return
-        BindPeriodNValueKind()
+        BindDateKind()
         BindCategoryTree()
         BindDate()
         m_blnOnLoad = False
@@ -114,7 +114,7 @@ Public Class frmMain1
     End Function
 
 
-    Private Sub BindPeriodNValueKind()
+    Private Sub BindDateKind()
         Dim objTable As DataTable = InitNewDatatable()
         Dim blnDateKind As Boolean = m_objQueryCondition.m_blnRepublic
         objTable.Rows.Add(New Object() {DATE_KIND_西元, "西元"})
@@ -224,14 +224,14 @@ Public Class frmMain1
     Private Function BindDate(Optional ByVal strDateBeg As String = "" _
         , Optional ByVal strDateEnd As String = "") As Boolean
         Dim blnDateKind As Boolean = cboDateKind.SelectedValue = DATE_KIND_民國
-        Dim tblDim As DataTable = g_gmserv.DateDT(cboPeriod.SelectedValue, blnDateKind)
-        If IsNothing(tblDim) Then
+        Dim tblDate As DataTable = g_gmserv.DateDT(cboPeriod.SelectedValue, blnDateKind)
+        If IsNothing(tblDate) Then
             Return False
         End If
         ' Each combo gets its own table, so the two data-bound lists keep separate positions. With
         ' one shared table, choosing a begin date would also move the end date.
-        Dim tblEnd As DataTable = tblDim.Copy
-        If Not setListItem(cboDateBeg, tblDim, False, False, "") Then
+        Dim tblEnd As DataTable = tblDate.Copy
+        If Not setListItem(cboDateBeg, tblDate, False, False, "") Then
             Return False
         End If
         If Not setListItem(cboDateEnd, tblEnd, False, False, "") Then
@@ -272,7 +272,7 @@ Public Class frmMain1
         ' Built with the same fixed width as the list values, e.g. "11205" or "202305", so the
         ' string comparisons below order dates correctly.
         strCurDate = iCurYear.ToString(IIf(blnDateKind, "000", "0000")) & strDate
-        If tblDim.Rows.Count > 0 Then
+        If tblDate.Rows.Count > 0 Then
             If m_blnOnLoad Then
                 ' Saved dates are restored only during load, and only when both are set; otherwise
                 ' the default range applies.
@@ -326,7 +326,7 @@ Public Class frmMain1
         Dim row As DataRow
         Dim nodeTreeP As New TreeNode()
         Dim nodeTreeCh As TreeNode
-        Dim nodeTreeGcH As TreeNode
+        Dim nodeTreeGCh As TreeNode
         Dim strCategory As String
         Dim strItem As String
         Dim intItemId As Integer
@@ -367,15 +367,15 @@ Public Class frmMain1
                     ' With several dimension groups, the item node gets no tag and one child per
                     ' group. Because it has children, clicks on it are ignored.
                     For intDimensionId = 0 To dvDimension.Count - 1
-                        nodeTreeGcH = New TreeNode()
+                        nodeTreeGCh = New TreeNode()
                         row = dvDimension(intDimensionId).Row
 
-                        nodeTreeGcH.Tag = Join(New String() _
+                        nodeTreeGCh.Tag = Join(New String() _
                             {strCategory, row.Item("item_code"), nodeTreeCh.Text, row.Item("dimension_group_code"), intGroupId}, ":")
-                        nodeTreeGcH.Text = row.Item("group_name")
+                        nodeTreeGCh.Text = row.Item("group_name")
                         row = Nothing
 
-                        nodeTreeCh.Nodes.Add(nodeTreeGcH)
+                        nodeTreeCh.Nodes.Add(nodeTreeGCh)
                     Next
                 End If
                 nodeTreeP.Nodes.Add(nodeTreeCh)
@@ -398,7 +398,7 @@ Public Class frmMain1
     End Sub
 
     Private Sub tvItem1_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvItem1.NodeMouseClick
-        Dim strPublicSet As String()
+        Dim aryTag As String()
         Dim aryDimensionNode(10) As TreeNode
         Dim blnIsProduct As Boolean
         Dim tblDimension As DataTable
@@ -425,15 +425,15 @@ Public Class frmMain1
         Next
         ' Only leaf items act; parent nodes and categories just expand and collapse.
         If objNode.Nodes.Count = 0 AndAlso Not IsNothing(objNode.Parent) Then
-            strPublicSet = Split(objNode.Tag, ":")
-            tblDimension = g_gmserv.BindDimension(strPublicSet, intUpperId, blnIsProduct)
+            aryTag = Split(objNode.Tag, ":")
+            tblDimension = g_gmserv.BindDimension(aryTag, intUpperId, blnIsProduct)
             tvDimension.Nodes.Clear()
             ' Items without dimensions go straight into the selected list with empty dimension
             ' fields. A duplicate tag is skipped silently.
-            If tblDimension.Rows.Count = 0 OrElse strPublicSet(3) = "" Then
-                Dim strTag As String = Join(New String() {"", "", strPublicSet(1), strPublicSet(2), intUpperId, 0}, ":")
-                For Each objItem_l As ListBoxValue In m_objList
-                    If objItem_l.m_strValue = strTag Then
+            If tblDimension.Rows.Count = 0 OrElse aryTag(3) = "" Then
+                Dim strTag As String = Join(New String() {"", "", aryTag(1), aryTag(2), intUpperId, 0}, ":")
+                For Each objExisting As ListBoxValue In m_objList
+                    If objExisting.m_strValue = strTag Then
                         Return
                     End If
                 Next
@@ -443,7 +443,7 @@ Public Class frmMain1
                 lstSelected.Items.Add(objNode.Text)
             Else
                 If blnIsProduct Then
-                    AddNodes(tblDimension, tvDimension, Nothing, strPublicSet, "")
+                    AddNodes(tblDimension, tvDimension, Nothing, aryTag, "")
                     ' Product trees get select-all nodes from depth 3 down; other trees get them
                     ' from the root level.
                     AddCheckAllNode(tvDimension.Nodes, 0, 3, "全選", True)
@@ -473,7 +473,7 @@ Public Class frmMain1
 
                         nodeTree.Tag = Join(New String() _
                         {row.Item("dimension_code"), row.Item("dimension_name").ToString().Trim() _
-                        , strPublicSet(1), strPublicSet(2), intUpperId, row.Item("dimension_no")}, ":")
+                        , aryTag(1), aryTag(2), intUpperId, row.Item("dimension_no")}, ":")
 
                         aryDimensionNode(row.Item("depth")) = nodeTree
 
@@ -545,10 +545,10 @@ Public Class frmMain1
     ''' than one node. tvDimension_AfterCheck relies on that node being at index 0.
     ''' </summary>
     Sub AddCheckAllNode(ByVal objNodeCollection As TreeNodeCollection, ByVal intDepth As Integer, ByVal intDepthStart As Integer, ByVal strCheckAll As String, ByVal blnProduct As Boolean)
-        Dim intNoteCount As Integer = objNodeCollection.Count
+        Dim intNodeCount As Integer = objNodeCollection.Count
         Dim objNode As TreeNode
 
-        If intDepth >= intDepthStart AndAlso intNoteCount > 1 Then
+        If intDepth >= intDepthStart AndAlso intNodeCount > 1 Then
             ' 當點選的項目為"品名合集"時略過不顯示全選
             If Not (blnProduct And objNodeCollection(0).Nodes.Count > 0) Then
                 objNode = New TreeNode()
@@ -644,7 +644,7 @@ Public Class frmMain1
         Return True
     End Function
     Private Sub tvDimension_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvDimension.AfterCheck
-        Dim strPublicSet As String()
+        Dim aryTag As String()
         Dim intCount As Integer
         Dim i As Integer
         Dim objItem As ListBoxValue
@@ -659,7 +659,7 @@ Public Class frmMain1
         Dim strTag As String = e.Node.Tag
         Dim strItem As String
         Dim strDimension As String
-        Dim posParenx As Integer
+        Dim posParen As Integer
 
         If strText.Contains("全選") Then
             ' 點選"全選"項目時勾選或取消勾選全部子項目
@@ -669,20 +669,20 @@ Public Class frmMain1
 
         ' 建立儲存值所需的資訊
         If e.Node.Checked = True Then
-            strPublicSet = strTag.Split(":"c)
-            strItem = strPublicSet(DimenValue.ItemName)
+            aryTag = strTag.Split(":"c)
+            strItem = aryTag(DimenValue.ItemName)
 
             ' 檢查是否已有相同項目存在
-            For Each objItem_l As ListBoxValue In m_objList
-                If objItem_l.m_strValue = strTag Then
+            For Each objExisting As ListBoxValue In m_objList
+                If objExisting.m_strValue = strTag Then
                     Return
                 End If
             Next
             strDimension = strText
             If InStr(strDimension, "(") = 1 Then
-                posParenx = InStr(strDimension, ")")
-                If posParenx <> -1 Then
-                    strDimension = Mid(strDimension, posParenx + 1)
+                posParen = InStr(strDimension, ")")
+                If posParen <> -1 Then
+                    strDimension = Mid(strDimension, posParen + 1)
                 End If
             End If
             ' The label reads "item name：dimension name" unless the two are equal. The "(code)"
@@ -808,8 +808,8 @@ Public Class frmMain1
         Dim aryDimensionData(,) As Object
         Dim strTag As String
         Dim intDimensionCode As Integer
-        Dim strDimension As String
-        Dim strItem As String
+        Dim strItemCode As String
+        Dim strDimenCode As String
         Dim i As Integer
 
         Dim strMessage As String = ""
@@ -836,10 +836,10 @@ Public Class frmMain1
         For i = 0 To m_objList.Count - 1
             strTag = m_objList(i).m_strValue
             aryDimension = strTag.Split(":"c)
-            strDimension = aryDimension(DimenValue.ItemCode)
-            strItem = aryDimension(DimenValue.Code)
+            strItemCode = aryDimension(DimenValue.ItemCode)
+            strDimenCode = aryDimension(DimenValue.Code)
             intDimensionCode = aryDimension(DimenValue.No)
-            dt.Columns.Add(strDimension & " " & strItem, GetType(String))
+            dt.Columns.Add(strItemCode & " " & strDimenCode, GetType(String))
         Next
         SetArrayToDT(dt, aryDimensionData)
         frm.grdPreview.DataSource = dt

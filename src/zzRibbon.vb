@@ -20,10 +20,10 @@ Public Class zzRibbon
     #Region "IRibbonExtensibility Members"
 
     Public Function GetCustomUI(ByVal ribbonID As String) As String Implements IRibbonExtensibility.GetCustomUI
-        Dim assembly__1 As Assembly = Assembly.GetExecutingAssembly()
+        Dim thisAssembly As Assembly = Assembly.GetExecutingAssembly()
         ' The lookup is by exact name; if it finds nothing, Office gets no ribbon markup and no
         ' buttons appear.
-        Dim resourceReader As Stream = assembly__1.GetManifestResourceStream("GMExcelAddIn.zzRibbon.xml")
+        Dim resourceReader As Stream = thisAssembly.GetManifestResourceStream("GMExcelAddIn.zzRibbon.xml")
         If IsNothing(resourceReader) Then
             Return Nothing
         Else
@@ -52,11 +52,11 @@ Public Class zzRibbon
     ''' Matches names ignoring case and returns Nothing when no resource matches.
     ''' </summary>
     Private Shared Function GetResourceText(ByVal resourceName As String) As String
-        Dim assembly__1 As Assembly = Assembly.GetExecutingAssembly()
-        Dim resourceNames As String() = assembly__1.GetManifestResourceNames()
+        Dim thisAssembly As Assembly = Assembly.GetExecutingAssembly()
+        Dim resourceNames As String() = thisAssembly.GetManifestResourceNames()
         For i As Integer = 0 To resourceNames.Length - 1
             If String.Compare(resourceName, resourceNames(i), StringComparison.OrdinalIgnoreCase) = 0 Then
-                Using resourceReader As StreamReader = New StreamReader(assembly__1.GetManifestResourceStream(resourceNames(i)))
+                Using resourceReader As StreamReader = New StreamReader(thisAssembly.GetManifestResourceStream(resourceNames(i)))
                     If resourceReader IsNot Nothing Then
                         Return resourceReader.ReadToEnd()
                     End If
