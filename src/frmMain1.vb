@@ -116,7 +116,6 @@ Public Class frmMain1
 
     Private Sub BindDateKind()
         Dim objTable As DataTable = InitNewDatatable()
-        Dim blnDateKind As Boolean = m_objQueryCondition.m_blnRepublic
         objTable.Rows.Add(New Object() {DATE_KIND_西元, "西元"})
         objTable.Rows.Add(New Object() {DATE_KIND_民國, "民國"})
 
@@ -501,7 +500,6 @@ Public Class frmMain1
         Dim dv As DataView = New DataView(dt)
         Dim dv_check As DataView = New DataView(dt)
         Dim row As DataRowView
-        Dim intCount As Integer = 0
         Dim i As Integer
         ' Recursive: builds the children of strParent, where "" means the roots.
         dv.RowFilter = "parentcode = '" & strParent & "'"
@@ -535,8 +533,6 @@ Public Class frmMain1
             End If
 
             AddNodes(dt, objTree, objNodeTemp, aryCode, row.Item("code"))
-
-            intCount += 1
         Next
     End Sub
 
@@ -807,7 +803,6 @@ Public Class frmMain1
         Dim aryDimension() As String
         Dim aryDimensionData(,) As Object
         Dim strTag As String
-        Dim intDimensionCode As Integer
         Dim strItemCode As String
         Dim strDimenCode As String
         Dim i As Integer
@@ -838,7 +833,6 @@ Public Class frmMain1
             aryDimension = strTag.Split(":"c)
             strItemCode = aryDimension(DimenValue.ItemCode)
             strDimenCode = aryDimension(DimenValue.Code)
-            intDimensionCode = aryDimension(DimenValue.No)
             dt.Columns.Add(strItemCode & " " & strDimenCode, GetType(String))
         Next
         SetArrayToDT(dt, aryDimensionData)
