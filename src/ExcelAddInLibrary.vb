@@ -277,7 +277,7 @@ Module ExcelAddInLibrary
             strFind = "item_code = " & g_gmserv.addQuot(strItemCode)
             ' A dimension number of 0 filters by item code alone. Otherwise the filter also checks
             ' the column dimension_code_N, where N is that number.
-            If strKeys(DimenValue.No) <> 0 Then
+            If intDimenNo <> 0 Then
                 '查詢此欄的第1筆資料：要顯示的數字格式、單位
                 strFind &= " and dimension_code_" & intDimenNo.ToString & " = " & g_gmserv.addQuot(strDimenCode)
             End If
